@@ -292,8 +292,10 @@ Partial Public Class TextWork
 
                         Hairetsu.stEnterDot(iStr).Dot.ptX = Val(strData(1))
                         Hairetsu.stEnterDot(iStr).Dot.ptY = Val(strData(2))
+                        Hairetsu.stEnterDot(iStr).lg = sGLayerG
+                        Hairetsu.stEnterDot(iStr).ly = sGLayerY
                         Hairetsu.stEnterDot(iStr).pn = iPrintScale
-                        Hairetsu.stEnterDot(iStr).pn = dBairitu
+                        Hairetsu.stEnterDot(iStr).Scale = dBairitu
 
 
                         iStr = iStr + 1

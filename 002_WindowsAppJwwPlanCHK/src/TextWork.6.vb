@@ -219,7 +219,7 @@ Partial Public Class TextWork
                 ItmNum = UBound(sArrayJ)
                 ' A second "lc" line follows the one written earlier, so the fill lines come after
                 ' this one.
-                sArrayJ(ItmNum) = "lc" & iLnTyp
+                sArrayJ(ItmNum) = "lc" & iLnClr
                 ReDim Preserve sArrayJ(ItmNum + 1)
             Else
                 ItmNum = UBound(sArrayJ)
