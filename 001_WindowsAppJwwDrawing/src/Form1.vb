@@ -135,9 +135,9 @@ Public Class Form1
             LineWork.MaxWallWdth = MaxWallWdth
         End If
         If MaxClmnWdth = 0 Then
-            LineWork.MaxClmnWdth = 3000
+            LineWork.MaxColumnWidth = 3000
         Else
-            LineWork.MaxClmnWdth = MaxClmnWdth
+            LineWork.MaxColumnWidth = MaxClmnWdth
         End If
         If MinWallWdth = 0 Then
             LineWork.MinWallWdth = 50
@@ -229,9 +229,9 @@ Public Class Form1
             LineWork.MaxWallWdth = MaxWallWdth
         End If
         If MaxClmnWdth = 0 Then
-            LineWork.MaxClmnWdth = 3000
+            LineWork.MaxColumnWidth = 3000
         Else
-            LineWork.MaxClmnWdth = MaxClmnWdth
+            LineWork.MaxColumnWidth = MaxClmnWdth
         End If
         If MinWallWdth = 0 Then
             LineWork.MinWallWdth = 50
