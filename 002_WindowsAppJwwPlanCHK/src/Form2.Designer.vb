@@ -64,7 +64,6 @@ Partial Class Form2
         Me.NumericUpDown1.Name = "NumericUpDown1"
         Me.NumericUpDown1.Size = New System.Drawing.Size(70, 19)
         Me.NumericUpDown1.TabIndex = 1
-        Me.NumericUpDown1.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.NumericUpDown1.Value = New Decimal(New Integer() {45, 0, 0, 0})
         '
         'Label2
@@ -83,7 +82,6 @@ Partial Class Form2
         Me.NumericUpDown2.Name = "NumericUpDown2"
         Me.NumericUpDown2.Size = New System.Drawing.Size(70, 19)
         Me.NumericUpDown2.TabIndex = 3
-        Me.NumericUpDown2.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.NumericUpDown2.Value = New Decimal(New Integer() {100, 0, 0, 0})
         '
         'Label3
@@ -102,7 +100,6 @@ Partial Class Form2
         Me.NumericUpDown3.Name = "NumericUpDown3"
         Me.NumericUpDown3.Size = New System.Drawing.Size(70, 19)
         Me.NumericUpDown3.TabIndex = 5
-        Me.NumericUpDown3.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.NumericUpDown3.Value = New Decimal(New Integer() {20, 0, 0, 0})
         '
         'Label4
@@ -121,7 +118,6 @@ Partial Class Form2
         Me.NumericUpDown4.Name = "NumericUpDown4"
         Me.NumericUpDown4.Size = New System.Drawing.Size(70, 19)
         Me.NumericUpDown4.TabIndex = 7
-        Me.NumericUpDown4.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.NumericUpDown4.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'Label5
@@ -140,7 +136,6 @@ Partial Class Form2
         Me.NumericUpDown5.Name = "NumericUpDown5"
         Me.NumericUpDown5.Size = New System.Drawing.Size(70, 19)
         Me.NumericUpDown5.TabIndex = 9
-        Me.NumericUpDown5.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.NumericUpDown5.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'Label6
@@ -159,7 +154,6 @@ Partial Class Form2
         Me.NumericUpDown6.Name = "NumericUpDown6"
         Me.NumericUpDown6.Size = New System.Drawing.Size(70, 19)
         Me.NumericUpDown6.TabIndex = 11
-        Me.NumericUpDown6.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.NumericUpDown6.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'Label7
