@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports WindowsAppJwwDrawing
 
 ' 001 の Form1 の仕事を、Form1 のハンドラーと本物のダイアログで行う（ダイアログにはテストが答える）
