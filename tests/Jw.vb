@@ -21,11 +21,15 @@ Friend Module Jw
             Select(Function(s) s.Split(" "c).Select(Function(v) Double.Parse(v)).ToArray()).ToArray()
     End Function
 
+    '"sl" 行の三角形（3頂点の X,Y）
+    Public Function Solids(lines As String()) As Double()()
+        Return lines.Where(Function(s) s.StartsWith("sl ")).
+            Select(Function(s) s.Substring(3).Split(" "c).Select(Function(v) Double.Parse(v)).ToArray()).ToArray()
+    End Function
+
     '"sl" 行の三角形の面積の合計
     Public Function SolidArea(lines As String()) As Double
-        Return lines.Where(Function(s) s.StartsWith("sl ")).
-            Select(Function(s) s.Substring(3).Split(" "c).Select(Function(v) Double.Parse(v)).ToArray()).
-            Sum(Function(t) Math.Abs((t(2) - t(0)) * (t(5) - t(1)) - (t(4) - t(0)) * (t(3) - t(1))) / 2)
+        Return Solids(lines).Sum(Function(t) Math.Abs((t(2) - t(0)) * (t(5) - t(1)) - (t(4) - t(0)) * (t(3) - t(1))) / 2)
     End Function
 
     '001 Form1 と同じく線色 1～9、101～109 を順に試し、領域のあった種類の数を返す

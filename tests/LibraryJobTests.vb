@@ -70,7 +70,7 @@ Public Class LibraryJobTests
         tw.HtchSolidOut(2)
         Dim out = Jw.Output()
         Assert.Equal(4000.0 * 3000 - 3700.0 * 2700, Jw.SolidArea(out), 3)
-        For Each t In out.Where(Function(s) s.StartsWith("sl ")).Select(Function(s) s.Substring(3).Split(" "c).Select(Function(v) Double.Parse(v)).ToArray())
+        For Each t In Jw.Solids(out)
             Dim cx = (t(0) + t(2) + t(4)) / 3, cy = (t(1) + t(3) + t(5)) / 3
             Assert.False(cx > 1150 And cx < 4850 And cy > 1150 And cy < 3850)
         Next
