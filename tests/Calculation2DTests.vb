@@ -81,6 +81,9 @@ Public Class Calculation2DTests
         Assert.True(Calculation2D.ChckLine())
         LoadBoundary({0, 1000, 1000, 0}, {0, 0, 1000, 1000})
         Assert.False(Calculation2D.ChckLine())
+        ' 幅 150 の壁：最後の辺は最初の辺とつなぐ
+        LoadBoundary({0, 0, 150, 150}, {0, 4000, 4000, 0})
+        Assert.True(Calculation2D.ChckLine())
     End Sub
 
     Private Shared Function Folded(x1 As Double, y1 As Double, x2 As Double, y2 As Double,

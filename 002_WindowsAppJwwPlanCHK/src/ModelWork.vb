@@ -1422,10 +1422,10 @@ Module ModelWork
                 End If
 
             ElseIf i = NumNmb Then
-                x1 = stChckLine.X1(i - 1)
-                y1 = stChckLine.Y1(i - 1)
-                x2 = stChckLine.X2(i - 1)
-                y2 = stChckLine.Y2(i - 1)
+                x1 = stChckLine.X1(0)
+                y1 = stChckLine.Y1(0)
+                x2 = stChckLine.X2(0)
+                y2 = stChckLine.Y2(0)
 
                 j = 0
                 ReDim BasePntA(3)
