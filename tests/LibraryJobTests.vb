@@ -97,6 +97,21 @@ Public Class LibraryJobTests
     End Sub
 
     <Fact>
+    Public Sub JunctionLinesAreNotMergedInLaterPasses()
+        ' 4本が1点で交わる。lc2 の線があるので2回目の結合が走る
+        Jw.Prepare("CROSS.TXT")
+        tw.TextIn(False, False, False, False, False)
+        Jw.NewLineWork().ParaLineMake(1, True, 0, 0)
+        Assert.Equal(3, UBound(Hairetsu.stEnterLineCnct))
+    End Sub
+
+    <Fact>
+    Public Sub AWallWithAMiddleLineFormsTwoPairs()
+        Assert.Equal(1, Detect("MID.TXT"))
+        Assert.Equal(7, UBound(Hairetsu.stPreLine))
+    End Sub
+
+    <Fact>
     Public Sub CrtAngPairsLinesThatMeetAtASmallAngle()
         Assert.Equal(0, Detect("TAPER.TXT"))
         Assert.Equal(1, Detect("TAPER.TXT", CrtAng:=5))

@@ -441,7 +441,7 @@ LoopEnd:
                         stEnterLineCnct(k).lt = 1
                         stEnterLineCnct(k).lc = intCurRgn
                         stEnterLineCnct(k).Scale = Cal1
-                        stEnterLineCnct(k).YFlg = False
+                        stEnterLineCnct(k).YFlg = If(gg = 0, stEnterLine(i).YFlg, stEnterLineCnct(i).YFlg)
                         k += 1
                     ElseIf Flg1 = 1 Then
                         ' A merge happened, so the result must be retried against the others in
@@ -499,8 +499,8 @@ LoopEnd1:
         Next
 
         ' stWall and stPreLine are sized here and trimmed to the filled counts after pairing. Each
-        ' pair can add up to four stPreLine entries: two sides and two end caps. A single line
-        ' (ENum = 0) falls to the last branch and gets one slot.
+        ' pair can add up to four stPreLine entries: two sides and two end caps, and every line but
+        ' one can start a pair. A single line (ENum = 0) falls to the last branch and gets one slot.
         If [ENum] = -1 Then
             ReDim stWall(-1)
             ReDim stPreLine(-1)
@@ -508,11 +508,11 @@ LoopEnd1:
             ReDim stWall(3)
             ReDim stPreLine(3)
         ElseIf [ENum] = 2 Then
-            ReDim stWall(5)
-            ReDim stPreLine(5)
+            ReDim stWall(7)
+            ReDim stPreLine(7)
         Else
-            ReDim stWall([ENum] * [ENum])
-            ReDim stPreLine([ENum] * [ENum])
+            ReDim stWall(Math.Max([ENum] * [ENum], [ENum] * 4 - 1))
+            ReDim stPreLine(Math.Max([ENum] * [ENum], [ENum] * 4 - 1))
         End If
 
         ' pAndW is the allowed mismatch between an end gap and the wall depth, as a multiple of
