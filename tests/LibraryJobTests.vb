@@ -81,6 +81,42 @@ Public Class LibraryJobTests
         Assert.Contains(segs, Function(s) s(0) = 11150 And s(1) = 1150)
     End Sub
 
+    '外形を一つ置いて塗り潰す
+    Private Sub FillOutline(ParamArray xy As Double())
+        Jw.Prepare("WALL.TXT")
+        tw.TextIn(False, False, False, False, False)
+        Dim n = xy.Length \ 2
+        ReDim Hairetsu.stPolylineRng(0, n)
+        For i = 0 To n
+            Hairetsu.stPolylineRng(0, i).ptX = xy(2 * (i Mod n))
+            Hairetsu.stPolylineRng(0, i).ptY = xy(2 * (i Mod n) + 1)
+        Next
+        tw.AreaFlg = 0
+        tw.HtchSolidOut(2)
+    End Sub
+
+    <Fact>
+    Public Sub FillRetriesInRandomOrderAndAsksWhenThatFails()
+        Dim asked = False
+        Dim answer = Sub()
+                         Jw.Answer("通知", Sub(d) Jw.Click(d, "OK"))
+                         Jw.Answer("通知", Sub(d)
+                                             asked = True
+                                             Jw.Click(d, "Yes")
+                                         End Sub)
+                     End Sub
+        ' 最初の順では途中で分けられない外形：元の外形から順を変えて分け直す
+        answer()
+        FillOutline(8000, 5000, 7000, 4000, 6000, 2000, 4000, 3000, 4000, 5000, 3000, 6000, 5000, 6000, 6000, 6000)
+        Assert.False(asked)
+        Assert.Equal(11000000.0, Jw.SolidArea(Jw.Output()), 3)
+        ' どの順でも分けられなければ、続けるかを尋ねる
+        Jw.Reset()
+        answer()
+        FillOutline(7000, 4000, 6000, 5000, 6000, 6000, 5000, 5000, 4000, 5000, 3000, 3000, 5000, 4000)
+        Assert.True(asked)
+    End Sub
+
     <Fact>
     Public Sub ParaLineMakeWithZeroTracesOnlyTheChosenKind()
         Assert.Equal(2, Detect("EXAMPLE.TXT"))

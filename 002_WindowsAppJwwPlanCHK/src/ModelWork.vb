@@ -655,6 +655,7 @@ Module ModelWork
         Dim stAref_t2() As POINT, stAref_t1() As POINT
         Dim stRefTriAngle() As Triangle
         Dim DlgRslt As DialogResult
+        Dim stOrgPoly() As POINT = stStrtPoly
         ChckFlg = 0
 
 
@@ -1020,8 +1021,8 @@ Module ModelWork
             ' the same area check.
             For pnt = 0 To 10
 
-                stStrtPolcp = stStrtPoly
-                Randm = New Random(10000)
+                stStrtPolcp = stOrgPoly
+                Randm = New Random(10000 + pnt)
                 min = 1000000
 
                 For j = 0 To nmp
@@ -1238,6 +1239,7 @@ Module ModelWork
             Next
         End If
         If ChckFlg = (-1) Then
+            DlgRslt = MessageBox.Show("三角形への分割に失敗しました。処理を続けますか?", "通知", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
             If DlgRslt <> DialogResult.Yes Then
                 Application.Exit()
             End If
