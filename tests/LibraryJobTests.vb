@@ -168,6 +168,7 @@ Public Class LibraryJobTests
 
     <Fact>
     Public Sub RoundTripWritesEveryElementBack()
+        ' ALL.TXT は最後の ch 行の後に4項目の cn 行を持つ
         Jw.Prepare("ALL.TXT")
         tw.TextIn(True, True, True, True, True)
         Hairetsu.iCngTxtType = 0
@@ -181,6 +182,8 @@ Public Class LibraryJobTests
         Dim i = Array.IndexOf(out, "pt 50100 200")
         Assert.Equal({"lg1", "ly2", "pn3"}, out.Skip(i - 3).Take(3))
         Assert.Contains("51000 1000 52000 1000", out)
+        ' ポリラインは最後の線の後で閉じる
+        Assert.Equal("#", out(Array.IndexOf(out, "54000 3000 54000 4000") + 1))
         Assert.Contains("lc3", out) : Assert.Contains("lt2", out)
         Assert.Equal(1, out.Count(Function(s) s.StartsWith("ci 55000 5000 100")))
         Assert.Equal(1, out.Count(Function(s) s.StartsWith("ch 50100 100 1 0") And s.EndsWith("ABC")))

@@ -638,7 +638,7 @@ Partial Public Class TextWork
                         End If
 
                         'PL直前件
-                        If Left(sTxtPrev, 1) = "#" Then
+                        If iGyo < iMaxGyo AndAlso Left(Hairetsu.sArrayJ(iGyo + 1), 1) = "#" Then
                             Hairetsu.stEnterPolyLine(iStr).EnFlg = 1
                         Else
                             Hairetsu.stEnterPolyLine(iStr).EnFlg = 0
@@ -913,7 +913,7 @@ Partial Public Class TextWork
                             i = 4
                             iCount = 0
                             strData2(4) = Right(sTxt, iCount2 - iLoc1(i - 1))
-                            Hairetsu.stEnterMojiH(iStr).cn = 0
+                            If iStr <= UBound(Hairetsu.stEnterMojiH) Then Hairetsu.stEnterMojiH(iStr).cn = 0
 
                         ElseIf Right(Left(sTxt, 4), 1) <> "$" Then
                             iCount = Right(sTxt, 1)
