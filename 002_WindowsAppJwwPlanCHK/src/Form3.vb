@@ -70,7 +70,7 @@ Public Class Form3
         ' Intnum2 is never assigned, so only slot 3 decides between defaults and the saved
         ' palette.
         If Hairetsu.sArrayD2(3 + Intnum2) = "" Then
-            ColorDialog1.CustomColors = {&HFEFEFE, &HFFAAAA, &HFF8888, &HFF6666, &HFF4444, &HFF2222, &HAAFFAA, &H88FF88, &H66FF66, &H44FF44, &H22FF22, &HAAAAFF, &H8888FF, &H8888FF, &H4444FF, &H2222FF}
+            ColorDialog1.CustomColors = {&HFEFEFE, &HFFAAAA, &HFF8888, &HFF6666, &HFF4444, &HFF2222, &HAAFFAA, &H88FF88, &H66FF66, &H44FF44, &H22FF22, &HAAAAFF, &H8888FF, &H6666FF, &H4444FF, &H2222FF}
         Else
             ColorDialog1.CustomColors = {CInt(Hairetsu.sArrayD2(3)), CInt(Hairetsu.sArrayD2(4)), CInt(Hairetsu.sArrayD2(5)), CInt(Hairetsu.sArrayD2(6)), CInt(Hairetsu.sArrayD2(7)), CInt(Hairetsu.sArrayD2(8)), CInt(Hairetsu.sArrayD2(9)), CInt(Hairetsu.sArrayD2(10)), CInt(Hairetsu.sArrayD2(11)), CInt(Hairetsu.sArrayD2(12)), CInt(Hairetsu.sArrayD2(13)), CInt(Hairetsu.sArrayD2(14)), CInt(Hairetsu.sArrayD2(15)), CInt(Hairetsu.sArrayD2(16)), CInt(Hairetsu.sArrayD2(17)), CInt(Hairetsu.sArrayD2(18))}
         End If

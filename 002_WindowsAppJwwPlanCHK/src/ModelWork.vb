@@ -162,7 +162,7 @@ Module ModelWork
                         ' rx rotates the outline order, and a sum past ScCnt wraps to the front.
                         ' Example: ScCnt = 3, p = 2 and rx = 3 give ix = 1.
                         If p + rx > ScCnt Then
-                            ix = p + rx - ScCnt - 1
+                            ix = (p + rx) Mod (ScCnt + 1)
                         Else
                             ix = p + rx
                         End If
@@ -426,7 +426,7 @@ Module ModelWork
                                             rIa = rIa + 1
                                         End If
                                     Next
-                                    For j = 0 To HnBna
+                                    For j = 0 To HnBna - 1
                                         stCandiRange(ra).Range(2 + rIa).ptX = BasePolyLine(j).ptX
                                         stCandiRange(ra).Range(2 + rIa).ptY = BasePolyLine(j).ptY
                                         rIa = rIa + 1
@@ -567,7 +567,7 @@ Module ModelWork
                                         rIa = rIa + 1
                                     End If
                                 Next
-                                For j = 0 To HnBnx
+                                For j = 0 To HnBnx - 1
                                     stRange2(2 + rIa).ptX = BasePolyLine(j).ptX
                                     stRange2(2 + rIa).ptY = BasePolyLine(j).ptY
                                     rIa = rIa + 1

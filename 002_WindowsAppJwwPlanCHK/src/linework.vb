@@ -1417,8 +1417,9 @@ LoopEnd1:
                                 End If
                             Loop
 
-                            ' ff reaching 20 shows the failure message and leaves the method.
-                            If ff = 20 Then
+                            ' Running out of attempts without success shows the failure message and
+                            ' leaves the method.
+                            If Not (cCondition = True And RoopCnt = 1) Then
                                 MessageBox.Show("内側の領域算出に失敗しました。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Hand)
                                 Exit Sub
                             End If
