@@ -651,7 +651,7 @@ Module ModelWork
         Dim stPolylinem() As POINT
         Dim stTriPnt(2) As POINT
         Dim stTopPnt As Integer, Basis2 As Double, ChkNum As Integer, SumAref As Double, ScAref As Double, TriSum As Double
-        Dim TopList As New List(Of Integer), FDProc As New List(Of Integer)
+        Dim TopList As New List(Of Integer)
         Dim stAref_t2() As POINT, stAref_t1() As POINT
         Dim stRefTriAngle() As Triangle
         Dim DlgRslt As DialogResult
@@ -1259,7 +1259,7 @@ Module ModelWork
         Dim x1 As Double, y1 As Double, x2 As Double, y2 As Double
         Dim xx1 As Double, yy1 As Double, xx2 As Double, yy2 As Double
         Dim nx1 As Double, ny1 As Double, nx2 As Double, ny2 As Double
-        Dim agl As Double = 100
+        Dim OfstDist As Double = 100
         Dim stOfstLine As LineType
 
         Dim BasePntA() As Double, BasePntB() As Double
@@ -1367,14 +1367,12 @@ Module ModelWork
             x2 = stChckLine.X2(i - 1)
             y2 = stChckLine.Y2(i - 1)
 
-            Dim dmbr As Object
-            Dim sngr As Single
-            ' The offset distance agl = 100 goes to VecParaMoveRight as a Single. Its four
-            ' returned values are read as start x, start y, end x and end y.
-            sngr = agl
+            Dim CrdVal As Double
+            ' The offset distance is OfstDist = 100. VecParaMoveRight's four returned values are
+            ' read as start x, start y, end x and end y.
             p = 0
-            For Each dmbr In MyCal.VecParaMoveRight(x1, y1, x2, y2, sngr)
-                BasePntA(p) = dmbr
+            For Each CrdVal In MyCal.VecParaMoveRight(x1, y1, x2, y2, OfstDist)
+                BasePntA(p) = CrdVal
                 p = p + 1
             Next
             ' xx1..yy2 keep the offset of line i - 1 before BasePntA is refilled with the offset
@@ -1392,8 +1390,8 @@ Module ModelWork
 
                 j = 0
                 ReDim BasePntA(3)
-                For Each dmbr In MyCal.VecParaMoveRight(x1, y1, x2, y2, sngr)
-                    BasePntA(j) = dmbr
+                For Each CrdVal In MyCal.VecParaMoveRight(x1, y1, x2, y2, OfstDist)
+                    BasePntA(j) = CrdVal
                     j = j + 1
                 Next
                 nx1 = BasePntA(0)
@@ -1411,8 +1409,8 @@ Module ModelWork
                     stOfstLine.Y1(i - 1 + 1) = yy2
                 Else
                     k = 0
-                    For Each dmbr In MyCal.LineIntSecL(xx1, yy1, xx2, yy2, nx1, ny1, nx2, ny2)
-                        BasePntB(k) = dmbr
+                    For Each CrdVal In MyCal.LineIntSecL(xx1, yy1, xx2, yy2, nx1, ny1, nx2, ny2)
+                        BasePntB(k) = CrdVal
                         k = k + 1
                     Next
 
@@ -1431,8 +1429,8 @@ Module ModelWork
 
                 j = 0
                 ReDim BasePntA(3)
-                For Each dmbr In MyCal.VecParaMoveRight(x1, y1, x2, y2, sngr)
-                    BasePntA(j) = dmbr
+                For Each CrdVal In MyCal.VecParaMoveRight(x1, y1, x2, y2, OfstDist)
+                    BasePntA(j) = CrdVal
                     j = j + 1
                 Next
                 nx1 = BasePntA(0)
@@ -1447,8 +1445,8 @@ Module ModelWork
                     stOfstLine.Y1(0) = yy2
                 Else
                     k = 0
-                    For Each dmbr In MyCal.LineIntSecL(xx1, yy1, xx2, yy2, nx1, ny1, nx2, ny2)
-                        BasePntB(k) = dmbr
+                    For Each CrdVal In MyCal.LineIntSecL(xx1, yy1, xx2, yy2, nx1, ny1, nx2, ny2)
+                        BasePntB(k) = CrdVal
                         k = k + 1
                     Next
 

@@ -12,16 +12,8 @@ Partial Public Class TextWork
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
-        Dim l As Integer
         Dim iPtsNum As Integer
-        Dim stPolyW As Double
-        Dim stPolyH As Double
-        Dim stPolyS As Double
         Dim ItmNum As Integer
-        Dim OrgX() As Double = New Double(3) {}
-        Dim OrgBS() As String = New String(9) {}
-        Dim OrgBSNUM() As String = New String(9) {}
-        Dim OrgLINETYPE() As Integer = New Integer(9) {}
 
         Dim sPtX As Double
         Dim sPtY As Double
@@ -29,9 +21,6 @@ Partial Public Class TextWork
         Dim ePtY As Double
 
         Dim DefLayer As Integer
-        Dim ptX As Double
-        Dim ptY As Double
-        Dim LayCount As Integer
         Dim pt1X As Double
         Dim pt1Y As Double
         Dim pt2X As Double
@@ -63,7 +52,7 @@ Partial Public Class TextWork
         ' The warning does not stop the output. The comparison is exact: a stored value of 50
         ' gives 0.02, which must equal iScale exactly. A stored 0 gives Infinity instead of an
         ' error.
-        iCngScale = CDbl(1 / _layerScales(DefLayer))
+        iCngScale = 1 / _layerScales(DefLayer)
         If iCngScale <> iScale Then
             MessageBox.Show("レイヤグループの縮尺が異なるため正しく描画できません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If

@@ -7,14 +7,9 @@ Partial Public Class TextWork
     ''' </summary>
     Public Sub TextOutAll(ByVal ACADflg As Boolean)
 
-        Dim vfp(15) As Double    ' ViewFromPoint
-        Dim vfv(3) As Double 'ViewFromVectorである。
-        Dim ucsOrg(2) As Double 'UCSOrg
         Dim iLp, iLpMax As Integer '繰返対応
         Dim s As String
         Dim iUb, iUb1 As Integer
-        Dim iLong As Integer
-        Dim n As Integer
         Dim oAcadApplication As AutoCAD.AcadApplication = Nothing
         Dim minusX As Single = 1000.0F '-1平行移動
         Dim iX, iY As Double
@@ -22,12 +17,9 @@ Partial Public Class TextWork
         Dim iW As Double
         Dim iXL, iXE, iYL, iYE As Double '座標
         Dim iR As Double '円半径
-        Dim iSA, iEA, iHA, iTA, iSX, iSY As Double '円起始角、円終点角、円斜円角、円断円角
-        Dim iA, iB, iDX, iDY, iH, iZui As Double '文字基点X,Y、文字位置点X、文字位置点Y、文字高さ、文字縦横比
+        Dim iSA, iEA, iHA, iTA As Double '円起始角、円終点角、円斜円角、円断円角
         Dim iK3(7) As Double
-        Dim atan1 As Double = Math.Atan(1)
         Dim dScale As Double
-        Dim iFrac As Integer
         Dim iA_HNP As Double
         Dim iA_KEI As Double
         Dim iA_STR As Double

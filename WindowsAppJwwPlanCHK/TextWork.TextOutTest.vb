@@ -19,13 +19,7 @@ Partial Public Class TextWork
         Dim y1 As Double
         Dim x2 As Double
         Dim y2 As Double
-        Dim dxfpt(15) As Double
-        Dim textpt(3) As Double
-        Dim insPt(2) As Double
         Dim AC As AutoCAD.AcadApplication = Nothing
-        Dim Pts(7) As Double    'AddLightWeightPolyline用配列
-        Dim PI As Double
-        PI = Math.Atan(1.0#) * 4
 
         If ACADflg = False Then
             i = UBound(Hairetsu.sArrayJ)
@@ -72,14 +66,13 @@ Partial Public Class TextWork
             '高さ設定
             Hairetsu.sTextH = Hairetsu.stKigou2(intC).Height
             ' Type size is 1.3 times the text height, e.g. 2.0 gives 2.6.
-            Hairetsu.siTxtTypeH = CSng((Hairetsu.sTextH * 1.3))
-            Hairetsu.siTxtTypeW = CSng((Hairetsu.sTextH * 1.3))
+            Hairetsu.siTxtTypeH = CSng(Hairetsu.sTextH * 1.3)
+            Hairetsu.siTxtTypeW = CSng(Hairetsu.sTextH * 1.3)
         End If
         '確認 書き込みメッセージ
         Dim sMsg As Single
         Dim dOfsSX As Double           'Ｘ方向長さ（Ｃａｄ）
         sMsg = 50.0#
-        dOfsSX = 0.005
         dOfsSX = 0.005
         If Hairetsu.stPolylineIn IsNot Nothing Then
             For intJ = 0 To Hairetsu.stPolylineIn.GetLength(0) - 1

@@ -27,9 +27,6 @@ Partial Public Class TextWork
         Dim ipL(15) As Integer
         Dim sLScale(15) As String
 
-        Dim sLen As Integer
-        sLen = sLayerScale.Length
-
         Dim i As Integer
         i = 0
 

@@ -1678,7 +1678,7 @@ LoopEnd1:
     ''' stPolylineRng is Nothing or holds no outline with two or more points.
     ''' </summary>
     Public Sub HatchMake()
-        Dim CalX1 As Double, CalY1 As Double, CalX2 As Double, CalY2 As Double, CalX(1) As Double
+        Dim CalX1 As Double, CalY1 As Double, CalX2 As Double, CalY2 As Double
         Dim k As Integer, max As Integer
         Dim i As Integer, ii As Integer, i2 As Integer
         Dim TrnsAnglGPtch As Double, TrnsAnglLPtch As Double
@@ -1974,7 +1974,6 @@ LoopEnd1:
     ''' </summary>
     Public Sub EachSepMake1(RptNum As Integer, TrnsAnglGPtch As Double, TrnsAnglLPtch As Double, AnglFlg As Integer)
 
-        Dim CalX(1) As Double
         Dim StX1 As Double, StY1 As Double
         Dim EnX1 As Double, EnY1 As Double
         Dim i As Integer, k As Integer, k1 As Integer
@@ -2142,7 +2141,6 @@ LoopEnd1:
     ''' </summary>
     Public Sub EachSepMake2(RptNum As Integer, TrnsAnglGPtch As Double, TrnsAnglLPtch As Double, AnglFlg As Integer)
 
-        Dim CalX(1) As Double
         Dim StX1 As Double, StY1 As Double
         Dim EnX1 As Double, EnY1 As Double
         Dim i As Integer, k As Integer, k1 As Integer
