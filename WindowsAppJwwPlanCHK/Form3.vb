@@ -1,7 +1,7 @@
 Public Class Form3
     Public Property Cancelflg As Integer
     'フォーム生成
-    Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form3_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'ファイルから配列へ変換
         Hairetsu.sArrayD2 = System.IO.File.ReadAllLines(Hairetsu.sFilePathD2, System.Text.Encoding.Default)
         Hairetsu.sArrayD3 = System.IO.File.ReadAllLines(Hairetsu.sFilePathD3, System.Text.Encoding.Default)
@@ -12,7 +12,6 @@ Public Class Form3
         ' Nothing, which compares equal to "" and so selects the defaults below. Extra lines are
         ' dropped.
         ReDim Preserve Hairetsu.sArrayD3(0)
-        Dim Intnum2 As Integer
         '配列から読込
         If Hairetsu.sArrayD2(0) = "" Then
             TextBox1.Text = Hairetsu.sLayerG
@@ -67,9 +66,8 @@ Public Class Form3
         ' Same byte order as FromWin32. For example, R=255, G=128, B=0 gives 255 + 32768 = 33023.
         Hairetsu.ClrStr = (Hairetsu.NumR + (Hairetsu.NumG * 256) + (Hairetsu.NumB * 256 * 256)).ToString
 
-        ' Intnum2 is never assigned, so only slot 3 decides between defaults and the saved
-        ' palette.
-        If Hairetsu.sArrayD2(3 + Intnum2) = "" Then
+        ' Only slot 3 decides between defaults and the saved palette.
+        If Hairetsu.sArrayD2(3) = "" Then
             ColorDialog1.CustomColors = {&HFEFEFE, &HFFAAAA, &HFF8888, &HFF6666, &HFF4444, &HFF2222, &HAAFFAA, &H88FF88, &H66FF66, &H44FF44, &H22FF22, &HAAAAFF, &H8888FF, &H6666FF, &H4444FF, &H2222FF}
         Else
             ColorDialog1.CustomColors = {CInt(Hairetsu.sArrayD2(3)), CInt(Hairetsu.sArrayD2(4)), CInt(Hairetsu.sArrayD2(5)), CInt(Hairetsu.sArrayD2(6)), CInt(Hairetsu.sArrayD2(7)), CInt(Hairetsu.sArrayD2(8)), CInt(Hairetsu.sArrayD2(9)), CInt(Hairetsu.sArrayD2(10)), CInt(Hairetsu.sArrayD2(11)), CInt(Hairetsu.sArrayD2(12)), CInt(Hairetsu.sArrayD2(13)), CInt(Hairetsu.sArrayD2(14)), CInt(Hairetsu.sArrayD2(15)), CInt(Hairetsu.sArrayD2(16)), CInt(Hairetsu.sArrayD2(17)), CInt(Hairetsu.sArrayD2(18))}

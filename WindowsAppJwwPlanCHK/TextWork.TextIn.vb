@@ -37,7 +37,7 @@ Partial Public Class TextWork
 
         Dim iStr1, iStr2 As Integer
 
-        Dim logic_LCTYP_LNTYP_Cirl As New System.Collections.Generic.List(Of Integer)
+        Dim DupLineIdx As New System.Collections.Generic.List(Of Integer)
 
         'Jww出力CSVファイル
         Hairetsu.sArrayJ = System.IO.File.ReadAllLines(Hairetsu.sFilePathJ, System.Text.Encoding.Default)
@@ -483,7 +483,7 @@ Partial Public Class TextWork
         idx1 = UBound(stEnter)
         ReDim Hairetsu.stEnterLine(idx1)
 
-        logic_LCTYP_LNTYP_Cirl.Clear()
+        DupLineIdx.Clear()
 
         iStr = 0
         For iGyo = 0 To idx1
@@ -491,7 +491,7 @@ Partial Public Class TextWork
             ' Marks are never removed, so a segment marked by an earlier one is skipped and does
             ' not mark others in turn. The check plus the inner loop make this pass quadratic in
             ' the number of segments.
-            If logic_LCTYP_LNTYP_Cirl.Contains(iGyo) Then
+            If DupLineIdx.Contains(iGyo) Then
 
             Else
 
@@ -524,11 +524,11 @@ Partial Public Class TextWork
                         '完全重複
                         If Math.Abs(dKyoriA - ptFC(0).ptX) < 0.01 And Math.Abs(dKyoriB - ptFC(0).ptY) < 0.01 _
                         And Math.Abs(ptKH_M(0) - ptFC(1).ptX) < 0.01 And Math.Abs(ptKH_M(1) - ptFC(1).ptY) < 0.01 Then
-                            logic_LCTYP_LNTYP_Cirl.Add(j)
+                            DupLineIdx.Add(j)
                             '逆順重複
                         ElseIf Math.Abs(dKyoriA - ptFC(1).ptX) < 0.01 And Math.Abs(dKyoriB - ptFC(1).ptY) < 0.01 _
                         And Math.Abs(ptKH_M(0) - ptFC(0).ptX) < 0.01 And Math.Abs(ptKH_M(1) - ptFC(0).ptY) < 0.01 Then
-                            logic_LCTYP_LNTYP_Cirl.Add(j)
+                            DupLineIdx.Add(j)
 
                         End If
                     End If

@@ -1979,7 +1979,7 @@ LoopEnd1:
         Dim i As Integer, k As Integer, k1 As Integer
         Dim max As Integer, Cnt As Integer
         Dim imax As Integer
-        Dim samp1() As POINT
+        Dim SepPnt() As POINT
 
         imax = stPolylineRng.GetLength(0) - 1
 
@@ -2003,12 +2003,12 @@ LoopEnd1:
                 EnX1 = HtchLine1(i).EnPoint.ptX
                 EnY1 = HtchLine1(i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
                 Cnt = 0
 
-                For k = 0 To UBound(samp1)
-                    HtchLineSep1(0, k).ptX = samp1(k).ptX
-                    HtchLineSep1(0, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep1(0, k).ptX = SepPnt(k).ptX
+                    HtchLineSep1(0, k).ptY = SepPnt(k).ptY
                     If HtchLineSep1(0, k).ptX <> 0 Or HtchLineSep1(0, k).ptY <> 0 Then
                         Cnt += 1
                     End If
@@ -2031,11 +2031,11 @@ LoopEnd1:
                 EnX1 = HtchLine1(i).EnPoint.ptX
                 EnY1 = HtchLine1(i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
                 k1 = 0
-                For k = 0 To UBound(samp1)
-                    HtchLineSep1(i, k).ptX = samp1(k).ptX
-                    HtchLineSep1(i, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep1(i, k).ptX = SepPnt(k).ptX
+                    HtchLineSep1(i, k).ptY = SepPnt(k).ptY
                     If HtchLineSep1(i, k).ptX <> 0 Or HtchLineSep1(i, k).ptY <> 0 Then
                         k1 += 1
                     End If
@@ -2070,13 +2070,13 @@ LoopEnd1:
                 EnX1 = HtchLine2(i).EnPoint.ptX
                 EnY1 = HtchLine2(i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
 
                 max = 0
 
-                For k = 0 To UBound(samp1)
-                    HtchLineSep2(i, k).ptX = samp1(k).ptX
-                    HtchLineSep2(i, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep2(i, k).ptX = SepPnt(k).ptX
+                    HtchLineSep2(i, k).ptY = SepPnt(k).ptY
                     If HtchLineSep2(i, k).ptX <> 0 Or HtchLineSep2(i, k).ptY <> 0 Then
                         max += 1
                     End If
@@ -2109,13 +2109,13 @@ LoopEnd1:
                     EnX1 = HtchLine3(i).EnPoint.ptX
                     EnY1 = HtchLine3(i).EnPoint.ptY
 
-                    samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                    SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
 
                     max = 0
 
-                    For k = 0 To UBound(samp1)
-                        HtchLineSep3(i, k).ptX = samp1(k).ptX
-                        HtchLineSep3(i, k).ptY = samp1(k).ptY
+                    For k = 0 To UBound(SepPnt)
+                        HtchLineSep3(i, k).ptX = SepPnt(k).ptX
+                        HtchLineSep3(i, k).ptY = SepPnt(k).ptY
                         If HtchLineSep3(i, k).ptX <> 0 Or HtchLineSep3(i, k).ptY <> 0 Then
                             max += 1
                         End If
@@ -2146,7 +2146,7 @@ LoopEnd1:
         Dim i As Integer, k As Integer, k1 As Integer
         Dim max As Integer, Cnt As Integer
         Dim imax As Integer
-        Dim samp1() As POINT
+        Dim SepPnt() As POINT
 
         imax = stPolylineRng.GetLength(0) - 1
 
@@ -2170,12 +2170,12 @@ LoopEnd1:
                 EnX1 = HtchLine1(i).EnPoint.ptX
                 EnY1 = HtchLine1(i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
                 Cnt = 0
 
-                For k = 0 To UBound(samp1)
-                    HtchLineSep1(0, k).ptX = samp1(k).ptX
-                    HtchLineSep1(0, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep1(0, k).ptX = SepPnt(k).ptX
+                    HtchLineSep1(0, k).ptY = SepPnt(k).ptY
                     If HtchLineSep1(0, k).ptX <> 0 Or HtchLineSep1(0, k).ptY <> 0 Then
                         Cnt += 1
                     End If
@@ -2198,11 +2198,11 @@ LoopEnd1:
                 EnX1 = HtchLine1(i).EnPoint.ptX
                 EnY1 = HtchLine1(i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
                 k1 = 0
-                For k = 0 To UBound(samp1)
-                    HtchLineSep1(i, k).ptX = samp1(k).ptX
-                    HtchLineSep1(i, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep1(i, k).ptX = SepPnt(k).ptX
+                    HtchLineSep1(i, k).ptY = SepPnt(k).ptY
                     If HtchLineSep1(i, k).ptX <> 0 Or HtchLineSep1(i, k).ptY <> 0 Then
                         k1 += 1
                     End If
@@ -2233,13 +2233,13 @@ LoopEnd1:
                 EnX1 = HtchLine1(RptNum + 1 + i).EnPoint.ptX
                 EnY1 = HtchLine1(RptNum + 1 + i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
 
                 max = 0
 
-                For k = 0 To UBound(samp1)
-                    HtchLineSep1(RptNum + 1 + i, k).ptX = samp1(k).ptX
-                    HtchLineSep1(RptNum + 1 + i, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep1(RptNum + 1 + i, k).ptX = SepPnt(k).ptX
+                    HtchLineSep1(RptNum + 1 + i, k).ptY = SepPnt(k).ptY
 
                     If Not (HtchLineSep1(RptNum + 1 + i, k).ptX = 0 And HtchLineSep1(RptNum + 1 + i, k).ptY = 0) Then
                         max += 1
@@ -2274,13 +2274,13 @@ LoopEnd1:
                 EnX1 = HtchLine2(i).EnPoint.ptX
                 EnY1 = HtchLine2(i).EnPoint.ptY
 
-                samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
 
                 max = 0
 
-                For k = 0 To UBound(samp1)
-                    HtchLineSep2(i, k).ptX = samp1(k).ptX
-                    HtchLineSep2(i, k).ptY = samp1(k).ptY
+                For k = 0 To UBound(SepPnt)
+                    HtchLineSep2(i, k).ptX = SepPnt(k).ptX
+                    HtchLineSep2(i, k).ptY = SepPnt(k).ptY
                     If HtchLineSep2(i, k).ptX <> 0 Or HtchLineSep2(i, k).ptY <> 0 Then
                         max += 1
                     End If
@@ -2310,13 +2310,13 @@ LoopEnd1:
                     EnX1 = HtchLine3(i).EnPoint.ptX
                     EnY1 = HtchLine3(i).EnPoint.ptY
 
-                    samp1 = HtchSepMake(StX1, StY1, EnX1, EnY1)
+                    SepPnt = HtchSepMake(StX1, StY1, EnX1, EnY1)
 
                     max = 0
 
-                    For k = 0 To UBound(samp1)
-                        HtchLineSep3(i, k).ptX = samp1(k).ptX
-                        HtchLineSep3(i, k).ptY = samp1(k).ptY
+                    For k = 0 To UBound(SepPnt)
+                        HtchLineSep3(i, k).ptX = SepPnt(k).ptX
+                        HtchLineSep3(i, k).ptY = SepPnt(k).ptY
                         If HtchLineSep3(i, k).ptX <> 0 Or HtchLineSep3(i, k).ptY <> 0 Then
                             max += 1
                         End If
