@@ -62,12 +62,6 @@ Partial Public Class TextWork
             sArrayJ(i) = sArrayJ(i + 1)
         Next
         ReDim Preserve sArrayJ(ItmNum - 1)
-        ItmNum = UBound(sArrayJ)
-        For i = 0 To ItmNum
-            If Left(sArrayJ(i), 2) = "cn" Then
-
-            End If
-        Next
         Dim StaLine As Integer
         StaLine = 0
         ItmNum = UBound(sArrayJ)
